@@ -3,7 +3,7 @@ Imports System.Drawing.Drawing2D
 Imports System.Timers
 
 
-<System.Drawing.ToolboxBitmap(GetType(Sellemex.MLightButton), "MLightButton.bmp")> _
+<System.Drawing.ToolboxBitmap(GetType(Sellemex.Win.MLightButton), "MLightButton.bmp")> _
 <AttributeUsage(AttributeTargets.All)> _
 <DefaultEvent("BackColorInfoChanged"), _
     DefaultProperty("BackColorInfo")> _
