@@ -420,7 +420,7 @@ Public Class MLightButton
 
     Private Sub MLightButton_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
         ' This restores only if Enlarge is set at leave time, using the location and size
-        ' saved when the pointer entered.
+        ' saved when the pointer entered, if any.
         If Enlarge Then ChangeButtonSize("Normal")
 
         '//Change graphics
@@ -495,9 +495,11 @@ Public Class MLightButton
                         _BackColorInfo.FillBackGround(event_e, barInBounds)
                     Case ButtonStatusEnum.StatusMouseOver
                         _BackColorInfoOver.FillBackGround(event_e, barInBounds)
+                        backBrush.Dispose()
                         backBrush = New SolidBrush(_ForeColorOver)
                     Case ButtonStatusEnum.StatusMouseDown
                         _BackColorInfoDown.FillBackGround(event_e, barInBounds)
+                        backBrush.Dispose()
                         backBrush = New SolidBrush(_ForeColorDown)
                 End Select
 
@@ -510,6 +512,7 @@ Public Class MLightButton
             Else
                 '//Disabled button
                 _BackColorInfoDisabled.FillBackGround(event_e, barInBounds)
+                backBrush.Dispose()
                 backBrush = New SolidBrush(Color.SlateGray)
                 '//Right line
                 event_e.Graphics.DrawLine(borderPen, barInBounds.Right, barInBounds.Top, barInBounds.Right, barInBounds.Bottom - 2)
@@ -528,7 +531,9 @@ Public Class MLightButton
             ' The focus frame is 3 pixels wide in ForeColor over the whole client rectangle,
             ' drawn last so it sits on top of the border.
             If Me.ContainsFocus Then
-                event_e.Graphics.DrawRectangle(New Pen(Me.ForeColor, 3), barOutBounds)
+                Using focusPen As New Pen(Me.ForeColor, 3)
+                    event_e.Graphics.DrawRectangle(focusPen, barOutBounds)
+                End Using
             End If
 
             '//Clean-up
@@ -631,9 +636,11 @@ Public Class MLightButton
             Case "Normal"
                 '//Restore the Button size
                 '//and Go back to the original position
-                '//(on MouseLeave or MouseUp)
+                '//(on MouseLeave or MouseUp), once, and only if MouseEnter saved them
+                If _SpaceButton.Size.IsEmpty Then Exit Sub
                 Location = _SpaceButton.Location
                 Size = _SpaceButton.Size
+                _SpaceButton = Nothing
 
         End Select
     End Sub

@@ -112,6 +112,13 @@ Public Class MLightButtonTests
         Raise(btn, "OnMouseEnter", EventArgs.Empty)
         Raise(btn, "OnMouseUp", Mouse(MouseButtons.Left))
         Assert.Equal(New Rectangle(100, 100, 90, 25), btn.Bounds)
+
+        '//Turned on while the pointer is over it: nothing was saved, nothing is restored
+        Dim btnLate As New MLightButton With {.Location = New Point(100, 100)}
+        Raise(btnLate, "OnMouseEnter", EventArgs.Empty)
+        btnLate.Enlarge = True
+        Raise(btnLate, "OnMouseLeave", EventArgs.Empty)
+        Assert.Equal(New Rectangle(100, 100, 90, 25), btnLate.Bounds)
     End Sub
 
     <Fact()> _
