@@ -458,7 +458,7 @@ Public Class MLightButton
     ''' Any exception while drawing is caught and reported through ErrorOnPaint instead of
     ''' escaping the paint message.
     ''' </summary>
-    Private Sub MLightPanel_Paint(ByVal sender As Object, ByVal event_e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+    Private Sub MLightButton_Paint(ByVal sender As Object, ByVal event_e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Try
             Dim backBrush As Brush
             Dim barOutBounds As Rectangle
@@ -546,7 +546,7 @@ Public Class MLightButton
         End Try
     End Sub
 
-    Private Sub MLightPanel_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub MLightButton_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' Paint uses the full Width and Height, so any size change, including the enlarge
         ' effect, needs a full repaint.
         Invalidate()
