@@ -460,7 +460,7 @@ Public Class MLightButton
     ''' </summary>
     Private Sub MLightButton_Paint(ByVal sender As Object, ByVal event_e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Try
-            Dim backBrush As Brush
+            Dim textBrush As Brush
             Dim barOutBounds As Rectangle
             Dim borderPen As Pen
             Dim barInBounds As Rectangle
@@ -474,7 +474,7 @@ Public Class MLightButton
             ' ForeColor is the text colour for the normal state. The hover and pressed
             ' branches replace this brush with ForeColorOver or ForeColorDown, and the
             ' disabled branch with SlateGray.
-            backBrush = New SolidBrush(ForeColor)
+            textBrush = New SolidBrush(ForeColor)
             borderPen = New Pen(Color.Black, 2)
 
             '//Ajust Text position and Text Alignment
@@ -495,12 +495,12 @@ Public Class MLightButton
                         _BackColorInfo.FillBackGround(event_e, barInBounds)
                     Case ButtonStatusEnum.StatusMouseOver
                         _BackColorInfoOver.FillBackGround(event_e, barInBounds)
-                        backBrush.Dispose()
-                        backBrush = New SolidBrush(_ForeColorOver)
+                        textBrush.Dispose()
+                        textBrush = New SolidBrush(_ForeColorOver)
                     Case ButtonStatusEnum.StatusMouseDown
                         _BackColorInfoDown.FillBackGround(event_e, barInBounds)
-                        backBrush.Dispose()
-                        backBrush = New SolidBrush(_ForeColorDown)
+                        textBrush.Dispose()
+                        textBrush = New SolidBrush(_ForeColorDown)
                 End Select
 
                 '//Draw button
@@ -512,8 +512,8 @@ Public Class MLightButton
             Else
                 '//Disabled button
                 _BackColorInfoDisabled.FillBackGround(event_e, barInBounds)
-                backBrush.Dispose()
-                backBrush = New SolidBrush(Color.SlateGray)
+                textBrush.Dispose()
+                textBrush = New SolidBrush(Color.SlateGray)
                 '//Right line
                 event_e.Graphics.DrawLine(borderPen, barInBounds.Right, barInBounds.Top, barInBounds.Right, barInBounds.Bottom - 2)
             End If
@@ -524,7 +524,7 @@ Public Class MLightButton
 
             '//Text
             SetTextAlign(rectText, barInBounds)
-            event_e.Graphics.DrawString(Me.Text, Me.Font, backBrush, rectText)
+            event_e.Graphics.DrawString(Me.Text, Me.Font, textBrush, rectText)
 
             '//Focus
             barOutBounds = Me.ClientRectangle
@@ -540,7 +540,7 @@ Public Class MLightButton
             barInBounds = Nothing
             rectText = Nothing
             borderPen.Dispose()
-            backBrush.Dispose()
+            textBrush.Dispose()
         Catch ex As Exception
             RaiseEvent ErrorOnPaint(Me, ex)
         End Try
