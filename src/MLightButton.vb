@@ -664,7 +664,7 @@ Public Class MLightButton
     Private Function GetTextWithEllipsis(ByVal strText As String, ByVal rectButton As Rectangle, ByVal e As System.Windows.Forms.PaintEventArgs) As String
         If strText.Length <= 1 Then Return strText
 
-        Dim intTextureIni, intTexture As Integer
+        Dim intHeightBtText, intAreaBtText As Integer
         Dim intWidthBtText As Integer
         Dim sizeText As SizeF
 
@@ -672,22 +672,22 @@ Public Class MLightButton
 
         '//Calculates the amount of space that we have to write the text
         intWidthBtText = rectButton.Width - _TextOffsetLeft - _TextOffsetRight
-        intTextureIni = rectButton.Height - _TextOffsetTop - _TextOffsetBottom
+        intHeightBtText = rectButton.Height - _TextOffsetTop - _TextOffsetBottom
 
-        intTexture = intWidthBtText * intTextureIni
+        intAreaBtText = intWidthBtText * intHeightBtText
 
-        Dim intTextureText As Integer = CInt(sizeText.Width * sizeText.Height)
+        Dim intAreaText As Integer = CInt(sizeText.Width * sizeText.Height)
 
         '//
         '//Remove the first Char until
         '//the string fits
         '//
         Dim s As String = strText
-        If intTexture >= intTextureText Then Return s
-        Do While intTexture < intTextureText
+        If intAreaBtText >= intAreaText Then Return s
+        Do While intAreaBtText < intAreaText
             s = s.Substring(1, s.Length - 1)
             sizeText = e.Graphics.MeasureString(s & "...", Font)
-            intTextureText = CInt(sizeText.Width * sizeText.Height)
+            intAreaText = CInt(sizeText.Width * sizeText.Height)
         Loop
         Return s & "..."
     End Function
@@ -697,46 +697,46 @@ Public Class MLightButton
     ''' MeasureString are kept.
     ''' </summary>
     Private Sub SetTextAlign(ByRef rectFText As RectangleF, ByVal rectButton As Rectangle)
-        Dim intDim, intRad, intTotWidth, intTotHeight As Integer
+        Dim intCenterY, intCenterX, intRightX, intBottomY As Integer
 
         '//Ajust the Text with the Offset values
-        intRad = CInt(rectButton.Width / 2 - rectFText.Width / 2)
-        intDim = CInt(rectButton.Height / 2 - rectFText.Height / 2)
+        intCenterX = CInt(rectButton.Width / 2 - rectFText.Width / 2)
+        intCenterY = CInt(rectButton.Height / 2 - rectFText.Height / 2)
 
-        intTotWidth = CInt(rectButton.Width - rectFText.Width - _TextOffsetRight)
-        intTotHeight = CInt(rectButton.Height - rectFText.Height - _TextOffsetBottom)
+        intRightX = CInt(rectButton.Width - rectFText.Width - _TextOffsetRight)
+        intBottomY = CInt(rectButton.Height - rectFText.Height - _TextOffsetBottom)
 
         Select Case TextAlign
             Case ContentAlignment.BottomCenter
-                rectFText.X = intRad
-                rectFText.Y = intTotHeight
+                rectFText.X = intCenterX
+                rectFText.Y = intBottomY
 
 
             Case ContentAlignment.BottomLeft
                 rectFText.X = _TextOffsetLeft
-                rectFText.Y = intTotHeight
+                rectFText.Y = intBottomY
 
 
             Case ContentAlignment.BottomRight
-                rectFText.X = intTotWidth
-                rectFText.Y = intTotHeight
+                rectFText.X = intRightX
+                rectFText.Y = intBottomY
 
 
             Case ContentAlignment.MiddleCenter
-                rectFText.X = intRad
-                rectFText.Y = intDim
+                rectFText.X = intCenterX
+                rectFText.Y = intCenterY
 
 
             Case ContentAlignment.MiddleLeft
                 rectFText.X = _TextOffsetLeft
-                rectFText.Y = intDim
+                rectFText.Y = intCenterY
 
             Case ContentAlignment.MiddleRight
-                rectFText.X = intTotWidth
-                rectFText.Y = intDim
+                rectFText.X = intRightX
+                rectFText.Y = intCenterY
 
             Case ContentAlignment.TopCenter
-                rectFText.X = intRad
+                rectFText.X = intCenterX
                 rectFText.Y = _TextOffsetTop
 
             Case ContentAlignment.TopLeft
@@ -744,7 +744,7 @@ Public Class MLightButton
                 rectFText.Y = _TextOffsetTop
 
             Case ContentAlignment.TopRight
-                rectFText.X = intTotWidth
+                rectFText.X = intRightX
                 rectFText.Y = _TextOffsetTop
         End Select
     End Sub
