@@ -38,8 +38,8 @@ Public Class MLightButton
     Private _BackColorInfoDisabled As clsBackColorInfo
 
 
-    Private _TextOffsetLeft
-    Private _TextOffsetTop
+    Private _TextOffsetLeft As Integer
+    Private _TextOffsetTop As Integer
     Private _TextOffsetRight As Integer
     Private _TextOffsetBottom As Integer
 
