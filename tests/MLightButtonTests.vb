@@ -1,5 +1,5 @@
 '//
-'//One test a job of ../shared/JOBS.md, through MLightButton as a program uses it:
+'//The tests of MLightButton, through the button as a program uses it:
 '//the looks are read from DrawToBitmap, the mouse is raised through the button's
 '//own On... methods, as Windows Forms raises them.
 '//
